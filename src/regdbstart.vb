@@ -11,6 +11,7 @@ Module regdbstart
     Public G_APP_CONFIG_R4 As AppConfig
 
     Public Sub Log(msg As String)
+        G_WIZARD.WriteLog(msg, False)
     End Sub
 
     Sub main(cmdArgs() As String)

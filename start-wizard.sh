@@ -1,0 +1,10 @@
+#!/usr/bin/env bash
+# Builds the wizard and starts it as a user would, under Mono with MONO_IOMAP=all.
+# Arguments are handed on, e.g. /dbinstall (see README: database-only start).
+set -euo pipefail
+cd "$(dirname "$0")"
+dotnet build -c Release -nologo -v q src/KontorR4Setup.vbproj
+export MONO_IOMAP=all
+exe="$PWD/src/bin/Release/net48/KontorR4Setup.exe"
+if [ -n "${SETUP_DIR:-}" ]; then mkdir -p "$SETUP_DIR" && cp "$(dirname "$exe")"/* "$SETUP_DIR"/ && exe="$SETUP_DIR/KontorR4Setup.exe"; fi
+exec mono "$exe" "$@"

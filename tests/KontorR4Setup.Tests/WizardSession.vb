@@ -1,0 +1,74 @@
+Imports System.Reflection
+
+''' <summary>
+''' Starts the wizard through regdbstart.main on this thread and runs a test's steps inside its
+''' message loop. Message boxes are modal: a timer answers each one from Answers (in order) and
+''' records its text in Shown; one that no answer was queued for is closed and counted as
+''' unexpected, which fails the test.
+''' </summary>
+Public Class WizardSession
+
+    Public Shared ReadOnly Answers As New Queue(Of MsgBoxResult)
+    Public Shared ReadOnly Shown As New List(Of String)
+    Private Shared ReadOnly Unexpected As New List(Of String)
+
+    Public Shared Sub Run(steps As Action(Of setupwizard))
+        Answers.Clear()
+        Shown.Clear()
+        Unexpected.Clear()
+        ' main loads the embedded assemblies once a process; a new start begins with none loaded.
+        GetType(EmbeddedAssembly).GetField("dic", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
+        regdbstart.G_WIZARD = Nothing
+        Dim failure As Exception = Nothing
+        Dim boxes As New Timer With {.Interval = 50}
+        AddHandler boxes.Tick, AddressOf AnswerMessageBoxes
+        Dim starter As New Timer With {.Interval = 50}
+        AddHandler starter.Tick,
+            Sub()
+                If regdbstart.G_WIZARD Is Nothing OrElse Not regdbstart.G_WIZARD.Visible Then Return
+                starter.Stop()
+                Try
+                    steps(regdbstart.G_WIZARD)
+                Catch ex As Exception
+                    failure = ex
+                End Try
+                If Not regdbstart.G_WIZARD.IsDisposed Then
+                    Answers.Clear()
+                    Answers.Enqueue(MsgBoxResult.Yes)
+                    regdbstart.G_WIZARD.Close()
+                End If
+            End Sub
+        boxes.Start()
+        starter.Start()
+        regdbstart.main(New String() {})
+        starter.Dispose()
+        boxes.Dispose()
+        If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
+        Assert.Empty(Unexpected)
+    End Sub
+
+    Private Shared Sub AnswerMessageBoxes(sender As Object, e As EventArgs)
+        Dim boxtype As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.MessageBox+MessageBoxForm")
+        For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType() Is boxtype).ToList()
+            Dim text As String = CStr(boxtype.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+            Shown.Add(text)
+            If Answers.Count > 0 Then
+                box.DialogResult = CType(Answers.Dequeue(), DialogResult)
+            Else
+                Unexpected.Add(text)
+                box.DialogResult = DialogResult.Cancel
+            End If
+        Next
+    End Sub
+
+    ''' <summary>Lets the message loop run until the condition holds.</summary>
+    Public Shared Sub WaitUntil(condition As Func(Of Boolean), Optional seconds As Integer = 30)
+        Dim until As Date = Now.AddSeconds(seconds)
+        Do Until condition()
+            If Now > until Then Throw New TimeoutException("condition not reached in " & seconds & " s")
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+    End Sub
+
+End Class
