@@ -36,7 +36,7 @@ Partial Public Class wizpage_download
         RaiseEvent EnablePrevButton("", False)
         Dim sel As String = vlist.Item(cbversion.Text)
         Timer1.Enabled = True
-        Download(sel, "https://setup-server.example", "", "", True)
+        Download(sel, CG_INSTSERVER, CG_INSTUSERNAME, CG_INSTPASSWD, True)
     End Function
 
     Public Sub PreparePage() Implements IWizardpage.PreparePage
@@ -81,7 +81,7 @@ Partial Public Class wizpage_download
                 Try
 
                     Dim clientapp = New WebClient
-                    Dim uriapp = New Uri("https://setup-server.example/config_v213.txt")
+                    Dim uriapp = New Uri(CG_INSTSERVER & "/" & CG_INSTVERSIONFILE)
 
                     versions = clientapp.DownloadString(uriapp)
                     nocancel = False

@@ -1,0 +1,47 @@
+''' <summary>Steps through the wizard's pages as a user does, for the tests of the later pages.</summary>
+Public Module Flow
+
+    ''' <summary>The stand-ins' web root that stubs/services serves.</summary>
+    Public ReadOnly WebRoot As String = Path.Combine(If(Environment.GetEnvironmentVariable("KONTOR_STUBS"), "/tmp/kontor-stubs"), "www")
+
+    Public Function Page(Of T As Control)(w As setupwizard) As T
+        Return DirectCast(w.panpage.Controls(0), T)
+    End Function
+
+    ''' <summary>A new, empty folder under the system's temp folder.</summary>
+    Public Function NewFolder(name As String) As String
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "kontor-tests", name)
+        If Directory.Exists(folder) Then Directory.Delete(folder, True)
+        Directory.CreateDirectory(Path.GetDirectoryName(folder))
+        Return folder
+    End Function
+
+    ''' <summary>Welcome page, "Neue Installation", licence terms accepted: the package page.</summary>
+    Public Sub ToPackagePage(w As setupwizard)
+        w.btnext.PerformClick()
+        Page(Of wizpage_license)(w).CheckBox1.Checked = True
+        w.btnext.PerformClick()
+        Assert.Equal("Installationspaket laden", w.lbtitle.Text)
+    End Sub
+
+    ''' <summary>On the package page: downloads the chosen package, on to the program files page.</summary>
+    Public Sub DownloadPackage(w As setupwizard)
+        ' An earlier session of this process may still hold the last download open.
+        File.Delete(Path.Combine(Application.StartupPath, "Kontor_R4_Paket.zip"))
+        w.btnext.PerformClick()
+        WizardSession.WaitUntil(Function() w.lbtitle.Text = "Programmdateien installieren")
+    End Sub
+
+    ''' <summary>Installs the program files into a new folder; the runtime page follows by itself
+    ''' and hands on to the licence request page.</summary>
+    Public Function InstallProgramFiles(w As setupwizard, name As String) As String
+        ToPackagePage(w)
+        DownloadPackage(w)
+        Dim target As String = NewFolder(name)
+        Page(Of wizpage_settings)(w).txtpath.Text = target
+        w.btnext.PerformClick()
+        WizardSession.WaitUntil(Function() w.lbtitle.Text = "Lizenzen anfordern")
+        Return target
+    End Function
+
+End Module
