@@ -178,6 +178,8 @@ Public Class setupwizard
                         .Description = "In diesem Schritt werden die von Kontor benötigten Runtime-Module ermittelt und mit der aktuell verfügbaren Version synchronisiert.",
                         .ProgressStep = "Runtime"})
 
+            Case "sql"
+                SetupEndpagelist("sqlinstall")
             Case "sap"
 
         End Select

@@ -8,6 +8,11 @@ Public Module Flow
         Return DirectCast(w.panpage.Controls(0), T)
     End Function
 
+    ''' <summary>Clicks a link label's first link, as the mouse does.</summary>
+    Public Sub ClickLink(link As LinkLabel)
+        GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
+    End Sub
+
     ''' <summary>A new, empty folder under the system's temp folder.</summary>
     Public Function NewFolder(name As String) As String
         Dim folder As String = Path.Combine(Path.GetTempPath(), "kontor-tests", name)
