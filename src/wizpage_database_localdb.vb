@@ -210,7 +210,7 @@ Public Class wizpage_database_localdb
 
         If optstandard.Checked Then
             'Standardwerte
-            connectionstring = "Data Source=(LocalDB)\MSSQLLocalDB;Integrated Security=True;Connection Timeout=30;language=Deutsch;"
+            connectionstring = G_CONNS_LOCALDB
         Else
             'Benutzerdefiniert 
 
@@ -221,7 +221,7 @@ Public Class wizpage_database_localdb
             ' then ignored.
             If Not dbname.ToLower.IndexOf("localdb") < 0 Then
                 'Standardwerte
-                connectionstring = "Data Source=(LocalDB)\MSSQLLocalDB;Integrated Security=True;Connection Timeout=30;language=Deutsch;"
+                connectionstring = G_CONNS_LOCALDB
 
             Else
                 Dim sqlse As Boolean = optinteg.Checked

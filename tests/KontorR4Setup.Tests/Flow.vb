@@ -8,6 +8,39 @@ Public Module Flow
         Return DirectCast(w.panpage.Controls(0), T)
     End Function
 
+    ''' <summary>The SQL login of the SQL Server stand-ins (stubs/services).</summary>
+    Public Const SqlLogin As String = "sa"
+    Public Const SqlPassword As String = "Kontor-R4-Stand-in"
+
+    ''' <summary>Runs a query on the SQL Server stand-in and returns the first column of the
+    ''' given result set.</summary>
+    Public Function SqlValues(database As String, sql As String, Optional resultset As Integer = 0) As List(Of Object)
+        Using conn As New Data.SqlClient.SqlConnection("data source=" & Environment.MachineName & "\KONTOR_NET_R4;Integrated Security=FALSE;user id=" & SqlLogin & ";pwd=" & SqlPassword & ";database=" & database)
+            conn.Open()
+            Using r = New Data.SqlClient.SqlCommand(sql, conn).ExecuteReader()
+                Dim values As New List(Of Object)
+                For i As Integer = 1 To resultset
+                    r.NextResult()
+                Next
+                While r.Read()
+                    values.Add(r(0))
+                End While
+                Return values
+            End Using
+        End Using
+    End Function
+
+    ''' <summary>Chooses user-defined settings on a database page: the server, SQL login and
+    ''' password.</summary>
+    Public Sub ChooseServer(page As Control, server As String, password As String)
+        Dim field = Function(name As String) page.Controls.Find(name, True)(0)
+        DirectCast(field("optuserdef"), RadioButton).Checked = True
+        DirectCast(field("codbname"), ComboBox).Text = server
+        DirectCast(field("optsql"), RadioButton).Checked = True
+        field("teuser").Text = SqlLogin
+        field("tepw").Text = password
+    End Sub
+
     ''' <summary>Clicks a link label's first link, as the mouse does.</summary>
     Public Sub ClickLink(link As LinkLabel)
         GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
