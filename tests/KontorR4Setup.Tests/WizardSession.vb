@@ -81,7 +81,7 @@ Public Class WizardSession
     Public Shared Sub WaitUntil(condition As Func(Of Boolean), Optional seconds As Integer = 30)
         Dim until As Date = Now.AddSeconds(seconds)
         Do Until condition()
-            If Now > until Then Throw New TimeoutException("condition not reached in " & seconds & " s, on page " & regdbstart.G_WIZARD.lbtitle.Text & " " & String.Join("|", Shown) & regdbstart.G_ZIPFILE)
+            If Now > until Then Throw New TimeoutException("condition not reached in " & seconds & " s, on page " & regdbstart.G_WIZARD.lbtitle.Text & "; messages: " & String.Join(" | ", Shown))
             Application.DoEvents()
             Threading.Thread.Sleep(20)
         Loop
