@@ -64,7 +64,6 @@ Module TdsServer
                         Case &H12 : PreLogin(reply)
                         Case &H10 : If Not Login(message, session, reply) Then Send(stream, reply) : Exit Do
                         Case &H1 : Batch(message, session, reply)
-                        Case &H6 : reply.Done(&H20, 0, 0)
                         Case Else
                             reply.ErrorToken(50000, 16, "The stand-in SQL Server does not take TDS message type " & type & ".")
                             reply.Done(&H2, 0, 0)
@@ -156,17 +155,7 @@ Module TdsServer
             Return False
         End If
         session.Tds72 = BitConverter.ToUInt32(message, 4) >= &H72000000UI
-        Dim database As String = field(68)
-        session.Database = "master"
         reply.EnvChange(1, "master", "master")
-        If database <> "" AndAlso Not Catalog.Exists(database) Then
-            reply.ErrorToken(4060, 11, "Cannot open database """ & database & """ requested by the login. The login failed.")
-            reply.Done(&H2, 0, 0)
-            Return False
-        ElseIf database <> "" Then
-            session.Database = Catalog.Name(database)
-            reply.EnvChange(1, session.Database, "master")
-        End If
         Dim v As Integer() = VersionParts()
         Dim name As String = "Microsoft SQL Server"
         Dim tdsversion As Byte() = BitConverter.GetBytes(BitConverter.ToUInt32(message, 4)).Reverse().ToArray()

@@ -15,8 +15,9 @@ Public Module Flow
     ''' <summary>Runs a query on the SQL Server stand-in and returns the first column of the
     ''' given result set.</summary>
     Public Function SqlValues(database As String, sql As String, Optional resultset As Integer = 0) As List(Of Object)
-        Using conn As New Data.SqlClient.SqlConnection("data source=" & Environment.MachineName & "\KONTOR_NET_R4;Integrated Security=FALSE;user id=" & SqlLogin & ";pwd=" & SqlPassword & ";database=" & database)
+        Using conn As New Data.SqlClient.SqlConnection("data source=" & Environment.MachineName & "\KONTOR_NET_R4;Integrated Security=FALSE;user id=" & SqlLogin & ";pwd=" & SqlPassword)
             conn.Open()
+            conn.ChangeDatabase(database)
             Using r = New Data.SqlClient.SqlCommand(sql, conn).ExecuteReader()
                 Dim values As New List(Of Object)
                 For i As Integer = 1 To resultset
