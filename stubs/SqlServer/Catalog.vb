@@ -57,13 +57,11 @@ Public Module Catalog
         Return list
     End Function
 
-    Public Function Exists(dbname As String) As Boolean
-        Return Files(dbname).Count > 0
-    End Function
-
-    ''' <summary>The name as the database was created.</summary>
-    Public Function Name(dbname As String) As String
-        Return Files(dbname)(0)(3)
+    ''' <summary>The files of a database that must exist.</summary>
+    Private Function FilesOf(dbname As String) As List(Of String())
+        Dim list As List(Of String()) = Files(dbname)
+        If list.Count = 0 Then Throw New SqlError(911, "Database '" & dbname & "' does not exist. Make sure that the name is entered correctly.")
+        Return list
     End Function
 
     Private Function DataFile(dbname As String) As String
@@ -94,10 +92,9 @@ Public Module Catalog
                 Dim m As Match
                 m = Regex.Match(text, "^use\s+\[?([^\]\s]+)\]?$", RegexOptions.IgnoreCase)
                 If m.Success Then
-                    Dim dbname As String = m.Groups(1).Value
-                    If Not Exists(dbname) Then Throw New SqlError(911, "Database '" & dbname & "' does not exist. Make sure that the name is entered correctly.")
-                    reply.EnvChange(1, Name(dbname), session.Database)
-                    session.Database = Name(dbname)
+                    Dim created As String = FilesOf(m.Groups(1).Value)(0)(3)
+                    reply.EnvChange(1, created, session.Database)
+                    session.Database = created
                     reply.Done(0, 0, 0)
                     Return
                 End If
@@ -120,7 +117,7 @@ Public Module Catalog
                 End If
                 m = Regex.Match(text, "^DBCC\s+SHRINKDATABASE\s*\(\s*(\w+)\s*\)$", RegexOptions.IgnoreCase)
                 If m.Success Then
-                    If Not Exists(m.Groups(1).Value) Then Throw New SqlError(2520, "Could not find database '" & m.Groups(1).Value & "'.")
+                    If Files(m.Groups(1).Value).Count = 0 Then Throw New SqlError(2520, "Could not find database '" & m.Groups(1).Value & "'.")
                     Using db = Connect(DataFile(m.Groups(1).Value))
                         Run(db, "VACUUM")
                     End Using
@@ -204,12 +201,11 @@ Public Module Catalog
             moves(mv.Groups(1).Value) = Local(mv.Groups(2).Value.Replace("''", "'"))
         Next
         Dim replace As Boolean = Regex.IsMatch(options, "\bREPLACE\b", RegexOptions.IgnoreCase)
-        If Exists(dbname) AndAlso Not replace Then Throw New SqlError(3154, "The backup set holds a backup of a database other than the existing '" & dbname & "' database.")
-        If Exists(dbname) Then
-            For Each f In Files(dbname)
-                File.Delete(f(1))
-            Next
-        End If
+        Dim existing As List(Of String()) = Files(dbname)
+        If existing.Count > 0 AndAlso Not replace Then Throw New SqlError(3154, "The backup set holds a backup of a database other than the existing '" & dbname & "' database.")
+        For Each f In existing
+            File.Delete(f(1))
+        Next
         Using master = Connect(Path.Combine(folder, "master.mdf"))
             Run(master, "DELETE FROM catalog_files WHERE dbname = @p0", dbname)
             For Each f In backupfiles
@@ -229,7 +225,7 @@ Public Module Catalog
 
     ''' <summary>ALTER DATABASE ... MODIFY FILE (NAME = 'old', NEWNAME = 'new').</summary>
     Private Sub RenameFile(dbname As String, logical As String, newname As String)
-        If Not Exists(dbname) Then Throw New SqlError(911, "Database '" & dbname & "' does not exist. Make sure that the name is entered correctly.")
+        FilesOf(dbname)
         Using master = Connect(Path.Combine(folder, "master.mdf"))
             If Run(master, "UPDATE catalog_files SET logical = @p2 WHERE dbname = @p0 AND logical = @p1", dbname, logical, newname) = 0 Then
                 Throw New SqlError(5041, "MODIFY FILE failed. File '" & logical & "' does not exist.")
