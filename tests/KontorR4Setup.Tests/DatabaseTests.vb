@@ -23,7 +23,7 @@ Public Class DatabaseTests
                 Dim dbpage = Page(Of wizpage_database_localdb)(w)
                 dbpage.optuserdef.Checked = True
                 Assert.True(dbpage.btinstall.Visible)
-                Directory.CreateDirectory(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "Downloads"))
+                Flow.DownloadsFolder()
                 dbpage.btinstall.PerformClick()
                 Assert.Equal("Datenbank installieren", w.lbtitle.Text)
                 WizardSession.WaitUntil(Function() w.panpage.Controls(0) IsNot dbpage AndAlso TypeOf w.panpage.Controls(0) Is wizpage_database_localdb)
@@ -111,7 +111,7 @@ Public Class DatabaseOnlyTests
     <Fact>
     Public Sub OldMissingOrRefusingServerGetsTheInstallOffer()
         FreshInstallation()
-        Directory.CreateDirectory(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "Downloads"))
+        Flow.DownloadsFolder()
         Dim host As String = Environment.MachineName
         For Each attempt In {({host & ",1533", SqlPassword, "Es ist mindestens ein SQL Server 2008 R2 erforderlich.", MsgBoxResult.Cancel, "Datenbank"}),
                              ({host & "\KONTOR_NET_R4", "falsch", "Login failed for user 'sa'.", MsgBoxResult.Cancel, "Datenbank"}),

@@ -42,6 +42,12 @@ Public Module Flow
         field("tepw").Text = password
     End Sub
 
+    ''' <summary>The user's Downloads folder, where the SQL install page puts the installer; a
+    ''' Windows user has it, so it is made here where it is missing.</summary>
+    Public Function DownloadsFolder() As String
+        Return Directory.CreateDirectory(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "Downloads")).FullName
+    End Function
+
     ''' <summary>Clicks a link label's first link, as the mouse does.</summary>
     Public Sub ClickLink(link As LinkLabel)
         GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})

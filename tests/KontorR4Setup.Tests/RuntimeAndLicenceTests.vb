@@ -82,9 +82,8 @@ Public Class RuntimeAndLicenceTests
     ''' machine's word size, runs it and goes on to the database page.</summary>
     <Fact>
     Public Sub SqlOptionDownloadsAndRunsTheLocalDbInstallerThenShowsTheDatabasePage()
-        Dim downloads As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "Downloads")
+        Dim downloads As String = Flow.DownloadsFolder()
         Dim installer As String = Path.Combine(downloads, If(Environment.Is64BitOperatingSystem, "sqllocaldb_64bit.msi", "sqllocaldb_32bit.msi"))
-        Directory.CreateDirectory(downloads)
         File.Delete(installer)
         File.Delete(installer & ".started.txt")
         WizardSession.Run(
