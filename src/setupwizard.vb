@@ -94,6 +94,7 @@ Public Class setupwizard
     ''' </summary>
     Public Sub InitProgressSteps(stepList As List(Of String))
         Me.ProgressSteps.Controls.Clear()
+        Me.ProgressSteps.ColumnStyles.Clear()
         Me.ProgressSteps.ColumnCount = stepList.Count
         Me.ProgressSteps.RowCount = 1
 

@@ -67,6 +67,9 @@ Partial Public Class wizpage_download
 
         Catch ex As Exception
             MsgBox(ex.ToString)
+            ShowPGElements(False)
+            RaiseEvent EnableNextButton("", True)
+            RaiseEvent EnablePrevButton("", True)
 
         End Try
 
@@ -125,6 +128,13 @@ Partial Public Class wizpage_download
             ShowPGElements(False)
             Exit Sub
         End If
+        If e.Error IsNot Nothing Then
+            ShowPGElements(False)
+            MsgBox(e.Error.Message, MsgBoxStyle.Exclamation, "Fehler")
+            RaiseEvent EnableNextButton("", True)
+            RaiseEvent EnablePrevButton("", True)
+            Exit Sub
+        End If
         regdbstart.G_ZIPFILE = Path.Combine(Application.StartupPath, vlist.Item(cbversion.Text).ToString)
         ShowPGElements(False)
         regdbstart.G_WIZARD.InitNextPage()
@@ -156,7 +166,7 @@ Partial Public Class wizpage_download
     End Sub
 
     Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick
-        pb1.Maximum = max_mb
+        pb1.Maximum = Math.Max(max_mb, akt_mb)
         pb1.Value = akt_mb
         lbprog.Text = "Download aktiv: " & akt_pro & "% von " & max_mb & " MB"
         ShowPGElements(True)

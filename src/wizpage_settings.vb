@@ -63,6 +63,8 @@ Public Class wizpage_settings
             p.StartInfo.CreateNoWindow = True
             p.Start()
             Dim output As String = p.StandardOutput.ReadToEnd
+            p.WaitForExit()
+            p.Dispose()
             If output Is Nothing OrElse output = "" Then Return False
             Return True
         Catch ex As Exception
@@ -149,6 +151,8 @@ Public Class wizpage_settings
             Return True
         Catch ex As Exception
             MsgBox("Das Installationspaket konnte nicht erfolgreich extrahiert werden: [" & ex.Message & "]. " & vbCrLf & vbCrLf & "Bitte kehren Sie zum vorherigen Installationsschritt zurück und laden das Installationspaket erneut herunter.", vbCritical + vbOKOnly, "Fehler")
+        Finally
+            If zipfile IsNot Nothing Then zipfile.Dispose()
         End Try
         Return False
     End Function

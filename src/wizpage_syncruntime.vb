@@ -7,7 +7,7 @@ Public Class wizpage_syncruntime
 
 
     Private vlist As New Hashtable
-    Private downloadurl As String = "http://downloads.example/runtime"
+    Private downloadurl As String = "https://downloads.example/runtime"
 
     Private akt_download As Int32 = 0
 
@@ -76,6 +76,12 @@ Public Class wizpage_syncruntime
         If e.Cancelled = True Then
             Exit Sub
         End If
+        If e.Error IsNot Nothing Then
+            MsgBox(e.Error.Message, MsgBoxStyle.Exclamation, "Fehler")
+            RaiseEvent EnableNextButton("", True)
+            RaiseEvent EnablePrevButton("", True)
+            Exit Sub
+        End If
 
         Dim datfile As String = Me.inppath.Text & "\_runtime\" & Dlist(akt_download).NeededVersion & ".txt"
         File.WriteAllText(datfile, Dlist(akt_download).VersionDate.ToString)
@@ -99,7 +105,7 @@ Public Class wizpage_syncruntime
     End Sub
 
     Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer1.Tick
-        pb1.Maximum = Me.max_mb
+        pb1.Maximum = Math.Max(Me.max_mb, Me.akt_mb)
         pb1.Value = Me.akt_mb
         Me.lbprog.Text = String.Format("Download aktiv: {0}% von {1} MB", Me.akt_pro, Me.max_mb)
 
@@ -207,8 +213,7 @@ Public Class wizpage_syncruntime
 
             Else
 
-                DoUnzip()
-                regdbstart.G_WIZARD.InitNextPage()
+                If DoUnzip() Then regdbstart.G_WIZARD.InitNextPage()
 
             End If
 
@@ -306,7 +311,12 @@ Public Class wizpage_syncruntime
 
         Catch ex As Exception
             MsgBox("Das Installationspaket konnte nicht erfolgreich extrahiert werden: [" & ex.Message & "]. " & vbNewLine & vbNewLine & "Bitte kehren Sie zum vorherigen Installationsschritt zurück und laden das Installationspaket erneut herunter.", MsgBoxStyle.Critical, "Fehler")
+            ShowPGElements(False)
+            RaiseEvent EnableNextButton("", True)
+            RaiseEvent EnablePrevButton("", True)
 
+        Finally
+            If zipfile IsNot Nothing Then zipfile.Dispose()
         End Try
 
         Return False

@@ -8,8 +8,8 @@ Public Class wizpage_tools_sqllocaldb
     Dim WithEvents client As Net.WebClient
     Dim vlist As New Hashtable
 
-    Dim downloadpath_64 As String = "http://install.example/localdb/sqllocaldb_64bit.msi"
-    Dim downloadpath_32 As String = "http://install.example/localdb/sqllocaldb_32bit.msi"
+    Dim downloadpath_64 As String = "https://install.example/localdb/sqllocaldb_64bit.msi"
+    Dim downloadpath_32 As String = "https://install.example/localdb/sqllocaldb_32bit.msi"
 
     Dim download_url As String = ""
     Dim download_dst As String = ""
@@ -62,6 +62,12 @@ Public Class wizpage_tools_sqllocaldb
         If e.Cancelled = True Then
             Exit Sub
         End If
+        If e.Error IsNot Nothing Then
+            MsgBox(e.Error.Message, MsgBoxStyle.Exclamation, "Fehler")
+            RaiseEvent EnableNextButton("", True)
+            RaiseEvent EnablePrevButton("", True)
+            Exit Sub
+        End If
         Dim si As New ProcessStartInfo(download_dst, setupoptions)
         si.WindowStyle = ProcessWindowStyle.Normal
         Dim MyProcess As New Process With {
@@ -69,6 +75,15 @@ Public Class wizpage_tools_sqllocaldb
             }
         MyProcess.Start()
         MyProcess.WaitForExit()
+        Dim exitcode As Integer = MyProcess.ExitCode
+        MyProcess.Dispose()
+        ' 3010: installiert, Neustart erforderlich
+        If exitcode <> 0 AndAlso exitcode <> 3010 Then
+            MsgBox(String.Format("Die Installation des Datenbank-Servers wurde nicht abgeschlossen (Fehlercode {0}).", exitcode), MsgBoxStyle.Exclamation, "Fehler")
+            RaiseEvent EnableNextButton("", True)
+            RaiseEvent EnablePrevButton("", True)
+            Exit Sub
+        End If
 
         regdbstart.G_WIZARD.InitNextPage()
 
@@ -85,7 +100,7 @@ Public Class wizpage_tools_sqllocaldb
     End Sub
 
     Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer1.Tick
-        pb1.Maximum = max_mb
+        pb1.Maximum = Math.Max(max_mb, akt_mb)
         pb1.Value = akt_mb
         lbprog.Text = String.Format("Download aktiv: {0}% von {1} MB", akt_pro, max_mb)
         ShowPGElements(True)

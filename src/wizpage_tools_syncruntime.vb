@@ -26,7 +26,7 @@ Public Class wizpage_tools_syncruntime
 
     Private vlist As New Hashtable
 
-    Private downloadurl As String = "http://install.vendor.example/runtime"
+    Private downloadurl As String = "https://install.vendor.example/runtime"
 
     Private akt_download As Integer = 0
 
@@ -89,6 +89,12 @@ Public Class wizpage_tools_syncruntime
         If e.Cancelled Then
             Exit Sub
         End If
+        If e.Error IsNot Nothing Then
+            MsgBox(e.Error.Message, MsgBoxStyle.Exclamation, "Fehler")
+            RaiseEvent EnableNextButton("", True)
+            RaiseEvent EnablePrevButton("", True)
+            Exit Sub
+        End If
 
         ' --- Neueste Dateidaten schreiben
         Dim tmpfile As String = inppath.Text + "\_runtime\" + Dlist(akt_download).NeededVersion + ".txt"
@@ -116,7 +122,7 @@ Public Class wizpage_tools_syncruntime
 
     Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer1.Tick
 
-        pb1.Maximum = max_mb
+        pb1.Maximum = Math.Max(max_mb, akt_mb)
         pb1.Value = akt_mb
 
 
@@ -126,7 +132,8 @@ Public Class wizpage_tools_syncruntime
     End Sub
 
     Private Sub btcancel_Click(sender As Object, e As EventArgs) Handles btcancel.Click
-        client.CancelAsync()
+        m_cancelzip = True
+        If client IsNot Nothing Then client.CancelAsync()
 
         RaiseEvent EnableNextButton("", True)
         RaiseEvent EnablePrevButton("", True)
@@ -238,8 +245,7 @@ Public Class wizpage_tools_syncruntime
                 akt_download = 0
                 StartDownload()
             Else ' nur extrahieren
-                DoUnzip()
-                G_WIZARD.InitNextPage()
+                If DoUnzip() Then G_WIZARD.InitNextPage()
             End If
 
         Catch ex As Exception
@@ -351,7 +357,12 @@ Public Class wizpage_tools_syncruntime
         Catch ex As Exception
             MsgBox("Das Installationspaket konnte nicht erfolgreich extrahiert werden: [" + ex.Message + "]. " + vbCrLf + vbCrLf + _
             "Bitte kehren Sie zum vorherigen Installationsschritt zurück und laden das Installationspaket erneut herunter.", MsgBoxStyle.Critical, "Fehler")
+            ShowPGElements(False)
+            RaiseEvent EnableNextButton("", True)
+            RaiseEvent EnablePrevButton("", True)
 
+        Finally
+            If zipfile IsNot Nothing Then zipfile.Dispose()
         End Try
 
         Return False

@@ -1,6 +1,6 @@
 ' Stand-in for the vendor's servers, on this machine (the host names are mapped to 127.0.0.1 by
-' stubs/services): the install server (https, port 443), the runtime servers and the LocalDB
-' download (http, port 80) and the registration service (https, port 1124).
+' stubs/services): the install server, the runtime servers and the LocalDB download (https, port
+' 443) and the registration service (https, port 1124).
 ' Usage: VendorServer <webroot> <certificate.pfx>
 ' Each host has a folder in <webroot>; a request for a file there gets that file, one for
 ' <name>.zip gets the folder <name> zipped, one for <name>.txt beside such a folder gets the time
@@ -21,7 +21,6 @@ Module VendorServer
     Sub Main(args() As String)
         webroot = args(0)
         Dim cert As New X509Certificate2(args(1), "")
-        Listen(80, Nothing)
         Listen(443, cert)
         Listen(1124, cert)
         Console.WriteLine("VendorServer: serving " & webroot)

@@ -53,6 +53,17 @@ Public Module Flow
         GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
     End Sub
 
+    ''' <summary>Clicks Next on a page whose step fails: the failure's message is answered and the
+    ''' page with that title stays, with Next and Back.</summary>
+    Public Sub NextFailsAndStays(w As setupwizard, title As String, failure As String)
+        WizardSession.Answers.Enqueue(MsgBoxResult.Ok)
+        w.btnext.PerformClick()
+        WizardSession.WaitUntil(Function() w.btnext.Enabled OrElse w.lbtitle.Text <> title)
+        Assert.Equal(title, w.lbtitle.Text)
+        Assert.True(w.btback.Enabled)
+        Assert.Contains(failure, WizardSession.Shown.Last())
+    End Sub
+
     ''' <summary>A new, empty folder under the system's temp folder.</summary>
     Public Function NewFolder(name As String) As String
         Dim folder As String = Path.Combine(Path.GetTempPath(), "kontor-tests", name)

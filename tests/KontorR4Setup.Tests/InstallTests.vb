@@ -16,7 +16,7 @@ Public Class InstallTests
     End Sub
 
     <Fact>
-    Public Sub DownloadShowsProgressAndAbbrechenCancelsIt()
+    Public Sub DownloadShowsProgressAbbrechenCancelsItAndAFailedOneIsShown()
         Dim big As String = Path.Combine(WebRoot, "install.talmeria.de", "Kontor_R4_Gross")
         Directory.CreateDirectory(big)
         Dim data(99 * 1024 * 1024) As Byte
@@ -39,9 +39,12 @@ Public Class InstallTests
                     Assert.Equal("Installationspaket laden", w.lbtitle.Text)
                     Assert.True(w.btnext.Enabled)
                     Assert.True(w.btback.Enabled)
+                    ' The package has gone from the server: the failed download is shown, the page stays.
+                    Directory.Delete(big, True)
+                    Flow.NextFailsAndStays(w, "Installationspaket laden", "(404) Not Found")
                 End Sub)
         Finally
-            Directory.Delete(big, True)
+            If Directory.Exists(big) Then Directory.Delete(big, True)
         End Try
     End Sub
 
