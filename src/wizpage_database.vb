@@ -91,9 +91,10 @@ Public Class wizpage_database
         Dim connStr As String
         Dim ok As Boolean = True
         Dim ret As String = ""
+        Dim dbConnection As SqlConnection = Nothing
         Try
             connStr = BuildConnectionString(True)
-            Dim dbConnection As New SqlConnection(connStr)
+            dbConnection = New SqlConnection(connStr)
 
             G_WIZARD.Cursor = Cursors.WaitCursor
             Me.Cursor = Cursors.WaitCursor
@@ -133,6 +134,7 @@ Public Class wizpage_database
         Finally
             G_WIZARD.Cursor = Cursors.Default
             Me.Cursor = Cursors.Default
+            If dbConnection IsNot Nothing Then dbConnection.Dispose()
         End Try
         Return ret
     End Function
@@ -305,7 +307,7 @@ Public Class wizpage_database
 
             ' Nothing means either no matching id or a failed load. Both lead to a new copy.
             If GetFirma(stfirma, m_progpath) Is Nothing Then
-                CopyFirma(demofirma, stfirma, "Standard Firma R4", m_progpath)
+                If Not CopyFirma(demofirma, stfirma, "Standard Firma R4", m_progpath) Then Return False
                 Log("Kopiere Konfiguration Demofirma_R4 zu Standardfirma_R4")
             Else
                 Log("Konfiguration Standardfirma_R4 besteht schon.")
@@ -350,6 +352,7 @@ Public Class wizpage_database
             ' of 15.
             ShowBar("Installation erfolgreich abgeschlossen", 100, 100)
             Log("Installation erfolgreich abgeschlossen!")
+            Return True
         Catch ex As Exception
             MsgBox(ex.ToString)
             Return False
@@ -366,9 +369,7 @@ Public Class wizpage_database
             nd.Attributes("id").Value = ToFirmaID
             nd.Attributes("title").Value = ToFirmaName
             nd.Attributes("dbname").Value = ToFirmaID
-            ' ChildNodes(0) must be the config root. A declaration or comment before the root
-            ' would receive the node instead.
-            mDoc.ChildNodes(0).AppendChild(nd)
+            mDoc.DocumentElement.AppendChild(nd)
             mDoc.Save(IO.Path.Combine(ProgPath, "config\config.xml"))
             Return True
         Catch ex As Exception
@@ -378,11 +379,12 @@ Public Class wizpage_database
         End Try
     End Function
     Public Function CreateDataBase() As Boolean
+        Dim dbConnection1 As SqlConnection = Nothing
         Try
 
 
             Dim DBConnection As String = BuildConnectionString(False)
-            Dim dbConnection1 As New SqlConnection(DBConnection)
+            dbConnection1 = New SqlConnection(DBConnection)
             Dim dbcommand1 As New SqlCommand("exec sp_helpdb Master", dbConnection1)
 
             Dim ds As DataSet = Nothing
@@ -518,6 +520,8 @@ Public Class wizpage_database
             Return True
         Catch ex As Exception
             MsgBox("Fehler aufgetreten: " & ex.Message, vbOKOnly Or vbCritical, "Fehler")
+        Finally
+            If dbConnection1 IsNot Nothing Then dbConnection1.Dispose()
         End Try
         Return False
 
@@ -575,6 +579,7 @@ Public Class wizpage_database
             Log("Datenbank Initialisierung beendet")
             Return True
         Catch ex As Exception
+            Log(ex.ToString)
             Return False
         Finally
             ' The connection is new, so connstate is always Closed and the connection is always

@@ -34,7 +34,9 @@ Public Class wizpage_database_localdb
         ' doInstall, because CopyFiles writes them into config.xml.
         If sMsg = "" Then
             'Alles ok 
-            G_SQLINTEGRATEDSECURITY = optinteg.Checked
+            ' The LocalDB connection (standard option or a name holding "localdb") always uses
+            ' integrated security, so config.xml gets it too.
+            G_SQLINTEGRATEDSECURITY = optinteg.Checked OrElse BuildConnectionString() = G_CONNS_LOCALDB
             G_SQLPWD = tepw.Text
             G_SQLUSERNAME = teuser.Text
             G_SQLSERVERNAME = codbname.Text
@@ -116,7 +118,7 @@ Public Class wizpage_database_localdb
 
     Private Function CheckSqlSqlServer() As String
         Dim sSql As String
-        Dim conn As SqlClient.SqlConnection
+        Dim conn As SqlClient.SqlConnection = Nothing
         Dim cmd As SqlCommand = Nothing
         Dim bUseSqlConnect As Boolean = True
         Dim sError As String = ""
@@ -174,6 +176,7 @@ Public Class wizpage_database_localdb
         Finally
             G_WIZARD.Cursor = Cursors.Default
             Me.Cursor = Cursors.Default
+            If conn IsNot Nothing Then conn.Dispose()
 
         End Try
 
@@ -372,7 +375,7 @@ Public Class wizpage_database_localdb
             ShowBar("Standardfirma wird erstellt", 4)
             'Standardfirma Konfig eintragen 
             If GetFirma(stfirma, m_progpath) Is Nothing Then
-                CopyFirma(demofirma, stfirma, "Standard Firma R4", m_progpath)
+                If Not CopyFirma(demofirma, stfirma, "Standard Firma R4", m_progpath) Then Return False
                 Log("Kopiere Konfiguration Demofirma_R4 zu Standardfirma_R4")
             Else
                 Log("Konfiguration Standardfirma_R4 besteht schon.")
@@ -444,7 +447,7 @@ Public Class wizpage_database_localdb
             imp.Attributes("title").Value = ToFirmaName
             imp.Attributes("dbname").Value = ToFirmaID
 
-            xDoc.ChildNodes(0).AppendChild(imp)
+            xDoc.DocumentElement.AppendChild(imp)
             xDoc.Save(Path.Combine(ProgPath, "config\config.xml"))
 
             Return True
@@ -460,8 +463,8 @@ Public Class wizpage_database_localdb
 
     Public Function CreateDataBase() As Boolean
         'Create both Database and init Standardfirma 
+        Dim conn As SqlConnection = Nothing
         Try
-            Dim conn As SqlConnection = Nothing
             Dim cmd As SqlCommand
             Dim dSet As DataSet = Nothing
             Dim targetdir As String = ""
@@ -590,6 +593,7 @@ Public Class wizpage_database_localdb
             ' Hides the progress display on success too; WriteInstalled shows it again at 100 of
             ' 100.
             ShowPGElements(False)
+            If conn IsNot Nothing Then conn.Dispose()
 
         End Try
 
@@ -653,6 +657,7 @@ Public Class wizpage_database_localdb
             Return True
 
         Catch ex As Exception
+            Log(ex.ToString)
             Return False
 
         Finally
