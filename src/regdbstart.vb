@@ -78,11 +78,11 @@ Module regdbstart
 
 
     Private Sub InitAppInfo()
-        Dim IWshProduct As String = IO.Path.GetFileName(Process.GetCurrentProcess().MainModule.FileName).ToLower()
+        Dim exename As String = IO.Path.GetFileName(Process.GetCurrentProcess().MainModule.FileName).ToLower()
 
         Dim itype = "setup"
-        If IWshProduct.Split("_"c).Length = 3 Then
-            itype = IWshProduct.Split("_"c)(2).Split(CChar("."))(0)
+        If exename.Split("_"c).Length = 3 Then
+            itype = exename.Split("_"c)(2).Split("."c)(0)
         End If
         itype = "pos"
 

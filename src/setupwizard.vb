@@ -59,7 +59,7 @@ Public Class setupwizard
         Public Wpage As IWizardpage
     End Class
 
-    Private Sub regwizard_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub setupwizard_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.PictureBox1.Image = regdbstart.G_APP_CONFIG_R4.Image
         Me.Label6.Text = String.Format("(c) 2019 talmeria software GmbH{0}Kontor R4 // Installationsassistent ({1})", vbCrLf, Application.ProductVersion)
 
@@ -274,7 +274,7 @@ Public Class setupwizard
             InitProgressSteps(stepList)
         End If
         ' The progress bar stays hidden on the first page.
-        Me.ProgressSteps.Visible = IIf(num > 0, True, False)
+        Me.ProgressSteps.Visible = num > 0
 
         For Each item As Control In Me.ProgressSteps.Controls
             Dim pl As Panel = TryCast(item, Panel)
