@@ -5,7 +5,7 @@ Imports System.Data.Sql
 Public Class wizpage_start
     Implements IWizardpage
 
-    Private setuptuptions As String = "/ACTION=Install /SECURITYMODE=SQL /SAPWD=<SA_PASSWORD> /INSTANCENAME=kontor_net_r4 "
+    Private setupoptions As String = "/ACTION=Install /SECURITYMODE=SQL /SAPWD=<SA_PASSWORD> /INSTANCENAME=kontor_net_r4 "
 
     ''' <summary>
     ''' Standard is tested first because opt_runtime keeps its checked state after the extra options
@@ -41,14 +41,14 @@ Public Class wizpage_start
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
-        Dim insstances As SqlDataSourceEnumerator = SqlDataSourceEnumerator.Instance
-        Dim sqlServerNames As DataTable = insstances.GetDataSources()
+        Dim instances As SqlDataSourceEnumerator = SqlDataSourceEnumerator.Instance
+        Dim sqlServerNames As DataTable = instances.GetDataSources()
 
         Dim shell As New WshShellClass()
         Dim sqlsetupDir As String = Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "Downloads")
         Dim sInfo As New ProcessStartInfo With {
              .FileName = Path.Combine(sqlsetupDir, "sqlexpress_2014_x64.exe"),
-             .Arguments = setuptuptions,
+             .Arguments = setupoptions,
              .WindowStyle = ProcessWindowStyle.Normal
         }
         ' This expects the installer to be already downloaded into the current user's Downloads
@@ -69,8 +69,7 @@ Public Class wizpage_start
     End Sub
 
     Private Sub hpdoku_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles hpdoku.LinkClicked
-        Dim webAddress As String = ""
-        webAddress = "http://downloads.talmeria.de/kontorR4/Installationsanleitung-Kontor_R4.pdf"
+        Dim webAddress As String = "http://downloads.talmeria.de/kontorR4/Installationsanleitung-Kontor_R4.pdf"
 
         Process.Start(webAddress)
     End Sub
