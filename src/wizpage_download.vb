@@ -16,14 +16,14 @@ Partial Public Class wizpage_download
     Function DoNextPage() As Boolean Implements IWizardpage.DoNextPage
 
         If optlocal.Checked Then
-            Dim Lfile As String = txtlocal.Text
+            Dim localfile As String = txtlocal.Text
 
-            If Lfile = "" Then
+            If localfile = "" Then
                 MsgBox("Bitte wählen Sie ein gültiges Installationspaket für Kontor R4 aus! ", MsgBoxStyle.Exclamation, "Fehler")
                 Exit Function
             End If
-            If System.IO.File.Exists(Lfile) = True Then
-                regdbstart.G_ZIPFILE = Lfile
+            If System.IO.File.Exists(localfile) = True Then
+                regdbstart.G_ZIPFILE = localfile
                 regdbstart.G_WIZARD.InitNextPage()
                 Exit Function
             Else
@@ -117,7 +117,6 @@ Partial Public Class wizpage_download
             Return True
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Fehler")
-            Exit Try
         End Try
         Return False
     End Function
@@ -174,7 +173,7 @@ Partial Public Class wizpage_download
 
     End Sub
 
-    Private Sub rbd_CheckedChanged(sender As Object, e As EventArgs) Handles optlocal.CheckedChanged, optdownload.CheckedChanged
+    Private Sub optlocal_CheckedChanged(sender As Object, e As EventArgs) Handles optlocal.CheckedChanged, optdownload.CheckedChanged
         panselect.Enabled = optlocal.Checked
         panselect.Visible = optlocal.Checked
         cbversion.Enabled = optdownload.Checked
