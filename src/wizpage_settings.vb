@@ -73,9 +73,9 @@ Public Class wizpage_settings
         Return False
     End Function
 
-    Private Sub CreateShortcuts(pt As String)
+    Private Sub CreateShortcuts(folder As String)
         Try
-            If Not Directory.Exists(pt) Then Directory.CreateDirectory(pt)
+            If Not Directory.Exists(folder) Then Directory.CreateDirectory(folder)
             Dim shortcuts As New List(Of ShortcutInfo)
             Dim item As New ShortcutInfo
             item.Name = G_APP_CONFIG_R4.ShortcutName
@@ -91,7 +91,6 @@ Public Class wizpage_settings
             For Each entry In shortcuts
                 Dim shell As New IWshRuntimeLibrary.WshShellClass
                 Dim shortcut As IWshRuntimeLibrary.IWshShortcut
-                Dim folder As String = pt
                 Dim linkname As String = entry.Name
                 Dim target As String = G_TARGETDIR & "\" & entry.Filepath
                 Dim linkpath As String = folder & "\" & linkname & ".lnk"
@@ -134,11 +133,11 @@ Public Class wizpage_settings
             For Each e As ZipEntry In zipfile.Entries
                 totalbytes += e.UncompressedSize
             Next e
-            Dim tpth As String = Me.txtpath.Text
-            If Not Directory.Exists(tpth) Then
-                Directory.CreateDirectory(tpth)
+            Dim targetpath As String = Me.txtpath.Text
+            If Not Directory.Exists(targetpath) Then
+                Directory.CreateDirectory(targetpath)
             End If
-            zipfile.ExtractAll(tpth, ExtractExistingFileAction.OverwriteSilently)
+            zipfile.ExtractAll(targetpath, ExtractExistingFileAction.OverwriteSilently)
 
             If m_cancelzip Then
                 ShowPGElements(False)
