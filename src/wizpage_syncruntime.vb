@@ -168,13 +168,13 @@ Public Class wizpage_syncruntime
 
             ' Herausfiltern aller downloadbaren Quellen:  Aus Config heraus die NeededVersion
             Dlist = New List(Of DownloadInfo)
-            Dim sortedlist As List(Of String) = New List(Of String)
+            Dim neededversions As New List(Of String)
             For Each conf In Configlist
-                If sortedlist.Contains(conf.NeededVersion) = False Then sortedlist.Add(conf.NeededVersion)
+                If neededversions.Contains(conf.NeededVersion) = False Then neededversions.Add(conf.NeededVersion)
             Next
 
-            ' Nun sind alle benötigten downloads in sortedlist eingedampft worden
-            For Each dwfile As String In sortedlist
+            ' Nun sind alle benötigten downloads in neededversions eingedampft worden
+            For Each dwfile As String In neededversions
 
                 ' DateiDatum-Check: Das ermittelte Datum aus der Datei DWFILE.txt soll hier erfasst und mit
                 ' dem abgelegten verglichen werden.
@@ -292,11 +292,10 @@ Public Class wizpage_syncruntime
                 totalbytes += entry.UncompressedSize
             Next
 
-            Dim extract_to As String = dstpath
-            If Directory.Exists(extract_to) = False Then Directory.CreateDirectory(extract_to)
+            If Directory.Exists(dstpath) = False Then Directory.CreateDirectory(dstpath)
 
             ' das hauptsächliche EXTRAHIEREN:
-            zipfile.ExtractAll(extract_to, ExtractExistingFileAction.OverwriteSilently)
+            zipfile.ExtractAll(dstpath, ExtractExistingFileAction.OverwriteSilently)
 
             If (m_cancelzip = True) Then
                 ShowPGElements(False)
