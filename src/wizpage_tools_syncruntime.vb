@@ -65,15 +65,14 @@ Public Class wizpage_tools_syncruntime
 
         Try
 
-            Dim idx As Integer = akt_download
-            Dim dinfo As DownloadInfo = Dlist(idx)
+            Dim dinfo As DownloadInfo = Dlist(akt_download)
 
-            Dim zipfile As String = downloadurl + "/" + dinfo.NeededVersion + ".zip"
-            Dim tmpfile As String = inppath.Text + "\_runtime\" + dinfo.NeededVersion + ".zip"
+            Dim zipurl As String = downloadurl + "/" + dinfo.NeededVersion + ".zip"
+            Dim dstfile As String = inppath.Text + "\_runtime\" + dinfo.NeededVersion + ".zip"
 
             client = New Net.WebClient
-            Dim uri As New Uri(zipfile)
-            client.DownloadFileAsync(uri, tmpfile)
+            Dim uri As New Uri(zipurl)
+            client.DownloadFileAsync(uri, dstfile)
 
             Timer1.Start()
 
@@ -97,8 +96,8 @@ Public Class wizpage_tools_syncruntime
         End If
 
         ' --- Neueste Dateidaten schreiben
-        Dim tmpfile As String = inppath.Text + "\_runtime\" + Dlist(akt_download).NeededVersion + ".txt"
-        File.WriteAllText(tmpfile, Dlist(akt_download).VersionDate.ToString)
+        Dim datfile As String = inppath.Text + "\_runtime\" + Dlist(akt_download).NeededVersion + ".txt"
+        File.WriteAllText(datfile, Dlist(akt_download).VersionDate.ToString)
 
 
         If akt_download = Me.Dlist.Count - 1 Then ' Download abgeschlossen, auspacken !
@@ -301,11 +300,11 @@ Public Class wizpage_tools_syncruntime
         ShowPGElements(True)
 
         For Each item In Configlist
-            Dim zipfile As String = inppath.Text + "\_runtime\" + item.NeededVersion + ".zip"
+            Dim srcfile As String = inppath.Text + "\_runtime\" + item.NeededVersion + ".zip"
 
-            If File.Exists(zipfile) Then
+            If File.Exists(srcfile) Then
                 Dim destfolder = Path.Combine(item.BasePath, item.DestSubpath)
-                If Not DoUnzip(zipfile, destfolder) Then
+                If Not DoUnzip(srcfile, destfolder) Then
                     Return False
                 End If
 
@@ -334,15 +333,11 @@ Public Class wizpage_tools_syncruntime
 
             'Kopieren in das aktuelle AppExec Verzeichnis
 
-            Dim destfolder = dstpath
-
-
-
-            If Not Directory.Exists(destfolder) Then
-                Directory.CreateDirectory(destfolder)
+            If Not Directory.Exists(dstpath) Then
+                Directory.CreateDirectory(dstpath)
             End If
 
-            zipfile.ExtractAll(destfolder, ExtractExistingFileAction.OverwriteSilently)
+            zipfile.ExtractAll(dstpath, ExtractExistingFileAction.OverwriteSilently)
             If m_cancelzip Then
 
                 ShowPGElements(False)
