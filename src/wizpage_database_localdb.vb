@@ -7,7 +7,7 @@ Public Class wizpage_database_localdb
 
     Const demofirma As String = "Demofirma_R4"
     Const stfirma As String = "Standardfirma_R4"
-    Const SciptName As String = "DBInit.sql"
+    Const ScriptName As String = "DBInit.sql"
     Const BatchName As String = "DBInit.bat"
 
     Private m_progpath As String = "C:\Program Files (x86)\Kontor_R4"
@@ -26,9 +26,7 @@ Public Class wizpage_database_localdb
     End Sub
     Public Function DoNextPage() As Boolean Implements Kontor_R4_Setup.IWizardpage.DoNextPage
 
-        Dim sMsg As String
-
-        sMsg = CheckSqlSqlServer()
+        Dim sMsg As String = CheckSqlServer()
 
         ' An empty message means the server check passed. The globals must be set before
         ' doInstall, because CopyFiles writes them into config.xml.
@@ -56,10 +54,9 @@ Public Class wizpage_database_localdb
             End If
         Else
             'Das wars nicht 
-            Dim iRes As MsgBoxResult = MsgBox(sMsg, MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.Question Or MsgBoxStyle.DefaultButton1 Or MsgBoxStyle.YesNoCancel, "Achtung")
+            Dim iRes As MsgBoxResult = MsgBox(sMsg, MsgBoxStyle.YesNoCancel Or MsgBoxStyle.Question, "Achtung")
 
-            ' The style flags OR together to 3 plus Question, which is YesNoCancel, so only Yes,
-            ' No or Cancel come back. Cancel lands in the last branch.
+            ' Cancel lands in the last branch.
             If iRes = MsgBoxResult.Yes Then
                 'ja bitte install database 
                 G_WIZARD.PageIndex = -1
@@ -108,7 +105,7 @@ Public Class wizpage_database_localdb
     End Sub
 
 
-    Private Sub chkInSec_CheckedChanged(sender As Object, e As EventArgs) Handles optsql.CheckedChanged, optinteg.CheckedChanged
+    Private Sub optinteg_CheckedChanged(sender As Object, e As EventArgs) Handles optsql.CheckedChanged, optinteg.CheckedChanged
         If optinteg.Checked = True Then
             pansql.Enabled = False
         Else
@@ -116,17 +113,16 @@ Public Class wizpage_database_localdb
         End If
     End Sub
 
-    Private Function CheckSqlSqlServer() As String
-        Dim sSql As String
+    Private Function CheckSqlServer() As String
+        Dim connStr As String
         Dim conn As SqlClient.SqlConnection = Nothing
         Dim cmd As SqlCommand = Nothing
-        Dim bUseSqlConnect As Boolean = True
         Dim sError As String = ""
 
         Try
-            sSql = BuildConnectionString()
+            connStr = BuildConnectionString()
 
-            conn = New SqlConnection(sSql)
+            conn = New SqlConnection(connStr)
             G_WIZARD.Cursor = Cursors.WaitCursor
             Me.Cursor = Cursors.WaitCursor
 
@@ -254,9 +250,6 @@ Public Class wizpage_database_localdb
         Try
             Dim connectionstring As String = BuildConnectionString()
 
-
-            Dim targetdb As String = ""
-
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
             Log("Installation Parameter")
@@ -294,7 +287,7 @@ Public Class wizpage_database_localdb
 
         Catch ex As Exception
             ' After the message the function returns False by default.
-            Dim x = MsgBox(ex.ToString)
+            MsgBox(ex.ToString)
 
         Finally
             Me.Cursor = Cursors.Default
@@ -383,7 +376,7 @@ Public Class wizpage_database_localdb
 
             Return True
         Catch ex As Exception
-            Dim i = MsgBox(ex.ToString)
+            MsgBox(ex.ToString)
             Return False
         End Try
     End Function
@@ -392,14 +385,12 @@ Public Class wizpage_database_localdb
         Dim tdoc As New XmlDocument
 
         Try
-            Dim xnode As XmlNode
             tdoc.Load(ProgPath & "\config\config.xml")
 
-            xnode = tdoc.SelectSingleNode("/config/firma[@id=" & Chr(34) & FirmenID & Chr(34) & "]")
-            Return xnode
+            Return tdoc.SelectSingleNode("/config/firma[@id=" & Chr(34) & FirmenID & Chr(34) & "]")
 
         Catch e As Exception
-            Dim x = MsgBox(e.ToString)
+            MsgBox(e.ToString)
             Return Nothing
 
         End Try
@@ -420,7 +411,7 @@ Public Class wizpage_database_localdb
             ShowBar("Installation erfolgreich abgeschlossen", 100, 100)
             Log("Installation erfolgreich abgeschlossen!")
         Catch ex As Exception
-            Dim x = MsgBox(ex.ToString)
+            MsgBox(ex.ToString)
             Return False
         End Try
 
@@ -440,14 +431,14 @@ Public Class wizpage_database_localdb
         Try
             xDoc.Load(Path.Combine(ProgPath, "config\config.xml"))
 
-            Dim imp As XmlNode = xDoc.SelectSingleNode("/config/firma [@id=" & Chr(34) & FromFirmaID & Chr(34) & "]").Clone()
+            Dim newfirma As XmlNode = xDoc.SelectSingleNode("/config/firma [@id=" & Chr(34) & FromFirmaID & Chr(34) & "]").Clone()
 
             'Eintragen 
-            imp.Attributes("id").Value = ToFirmaID
-            imp.Attributes("title").Value = ToFirmaName
-            imp.Attributes("dbname").Value = ToFirmaID
+            newfirma.Attributes("id").Value = ToFirmaID
+            newfirma.Attributes("title").Value = ToFirmaName
+            newfirma.Attributes("dbname").Value = ToFirmaID
 
-            xDoc.DocumentElement.AppendChild(imp)
+            xDoc.DocumentElement.AppendChild(newfirma)
             xDoc.Save(Path.Combine(ProgPath, "config\config.xml"))
 
             Return True
@@ -468,7 +459,6 @@ Public Class wizpage_database_localdb
             Dim cmd As SqlCommand
             Dim dSet As DataSet = Nothing
             Dim targetdir As String = ""
-            Dim dbname As String = "NewDataBase"
             Dim sql As String = ""
 
             Dim StandardfirmaExist As Boolean = False
@@ -490,7 +480,7 @@ Public Class wizpage_database_localdb
             da.Fill(dSet)
 
             'Zielverzeichnis ermitteln (Verzeichnis der master-Datenbank)
-            Dim s() As String = CStr(dSet.Tables(1).Rows(0).Item(2)).ToString.Split("\"c)
+            Dim s() As String = CStr(dSet.Tables(1).Rows(0).Item(2)).Split("\"c)
             da.Dispose()
             dSet.Dispose()
             ' sp_helpdb returns the database summary first and the file list second, and column 2
@@ -569,7 +559,7 @@ Public Class wizpage_database_localdb
                     ShowBar("Konfiguriere Datenbank Standardfirma", 12)
                     Application.DoEvents()
                     'Statictabellen in Standardfirma übertragen ! ! 
-                    InitTabel(connstring, stfirma)
+                    InitTable(connstring, stfirma)
                     Console.WriteLine(" ")
 
                 End If
@@ -601,10 +591,10 @@ Public Class wizpage_database_localdb
 
     End Function
 
-    Public Function InitTabel(ByVal conns As String, ByVal DBName As String) As Boolean
+    Public Function InitTable(ByVal conns As String, ByVal DBName As String) As Boolean
         'Holt aus Datenbank DBName alle Standardtabellen und initialisiert sie !   
 
-        Dim x As ConnectionState
+        Dim connstate As ConnectionState
         Dim conn As New SqlConnection(conns)
         Dim cmd As New SqlCommand
         Dim sql As String
@@ -614,9 +604,9 @@ Public Class wizpage_database_localdb
             Log("Initalisiere Datenbank:" & vbTab & DBName)
 
             cmd.Connection = conn
-            x = cmd.Connection.State
+            connstate = cmd.Connection.State
 
-            If x = ConnectionState.Closed Then
+            If connstate = ConnectionState.Closed Then
                 cmd.Connection.Open()
             End If
 
@@ -661,7 +651,7 @@ Public Class wizpage_database_localdb
             Return False
 
         Finally
-            If x = ConnectionState.Closed Then
+            If connstate = ConnectionState.Closed Then
                 cmd.Connection.Close()
             End If
 
@@ -673,11 +663,11 @@ Public Class wizpage_database_localdb
     Public Function StartInitScript(ByVal conns As String, ByVal DBName As String, ByVal Firma As String) As Boolean
         'Führt das DBInit Script der Firma in der Datenbank DBName aus
 
-        Dim x As ConnectionState
+        Dim connstate As ConnectionState
         Dim sql As String = ""
 
         Dim conn As New SqlConnection(conns)
-        Dim Kcmd As New SqlCommand
+        Dim cmd As New SqlCommand
 
         Try
             Log("Führe DBinit Script aus:" & vbTab & DBName & vbTab & Firma)
@@ -695,20 +685,20 @@ Public Class wizpage_database_localdb
                 Return True
             End If
 
-            Kcmd.Connection = conn
-            x = Kcmd.Connection.State
-            If x = ConnectionState.Closed Then
-                Kcmd.Connection.Open()
+            cmd.Connection = conn
+            connstate = cmd.Connection.State
+            If connstate = ConnectionState.Closed Then
+                cmd.Connection.Open()
             End If
-            Kcmd.Connection.ChangeDatabase(DBName)
-            Kcmd.CommandTimeout = 600
+            cmd.Connection.ChangeDatabase(DBName)
+            cmd.CommandTimeout = 600
 
             Log("Change Database:" & vbTab & DBName)
 
             ' The whole file runs as one batch. GO separators are a client tool convention, not
             ' T-SQL, so the script cannot contain them.
-            Kcmd.CommandText = sql
-            Kcmd.ExecuteNonQuery()
+            cmd.CommandText = sql
+            cmd.ExecuteNonQuery()
             Log("DBinit Script beendet")
 
             Return True
@@ -719,8 +709,8 @@ Public Class wizpage_database_localdb
             Return False
 
         Finally
-            If x = ConnectionState.Closed AndAlso Kcmd.Connection IsNot Nothing Then
-                Kcmd.Connection.Close()
+            If connstate = ConnectionState.Closed AndAlso cmd.Connection IsNot Nothing Then
+                cmd.Connection.Close()
             End If
 
         End Try
