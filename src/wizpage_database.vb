@@ -10,10 +10,10 @@ Public Class wizpage_database
 
     Private Const demofirma = "Demofirma_R4"
     Private Const stfirma = "Standardfirma_R4"
-    Private Const SciptName = "DBInit.sql"
+    Private Const ScriptName = "DBInit.sql"
     Private Const BatchName = "DBInit.bat"
     Public Function DoNextPage() As Boolean Implements IWizardpage.DoNextPage
-        Dim ret As String = CheckSqlSqlServer()
+        Dim ret As String = CheckSqlServer()
         If ret = "" Then
             ' The globals are set before doInstall because all later steps build their connection
             ' from them (BuildConnectionString(False)).
@@ -79,17 +79,16 @@ Public Class wizpage_database
         End If
 
     End Sub
-    Private Sub chkInSec_CheckedChanged(sender As Object, e As EventArgs) Handles optinteg.CheckedChanged, optsql.CheckedChanged
+    Private Sub optinteg_CheckedChanged(sender As Object, e As EventArgs) Handles optinteg.CheckedChanged, optsql.CheckedChanged
         If optinteg.Checked Then
             pansql.Enabled = False
         Else
             pansql.Enabled = True
         End If
     End Sub
-    Private Function CheckSqlSqlServer() As String
+    Private Function CheckSqlServer() As String
 
         Dim connStr As String
-        Dim ok As Boolean = True
         Dim ret As String = ""
         Dim dbConnection As SqlConnection = Nothing
         Try
@@ -103,12 +102,12 @@ Public Class wizpage_database
             ' The version comes back as a number made from the first four characters of
             ' productversion. For example, "10.50.1600.1" gives 10.5, "9.00.5000" gives 9 and
             ' "11.0.2100.60" gives 11.
-            Dim dbcommand As String = "SELECT CAST(SUBSTRING(CAST(SERVERPROPERTY('productversion') AS NVARCHAR),1,4) AS FLOAT)"
-            Dim cmd As New SqlCommand(dbcommand, dbConnection)
+            Dim stmt As String = "SELECT CAST(SUBSTRING(CAST(SERVERPROPERTY('productversion') AS NVARCHAR),1,4) AS FLOAT)"
+            Dim cmd As New SqlCommand(stmt, dbConnection)
             cmd.Connection.Open()
 
             cmd.CommandTimeout = 100
-            cmd.CommandText = dbcommand
+            cmd.CommandText = stmt
             Dim vers = cmd.ExecuteScalar()
 
 
@@ -178,7 +177,6 @@ Public Class wizpage_database
         Try
 
             Dim DBConnection As String = BuildConnectionString(False)
-            Dim ScriptSql As String = ""
             Cursor.Current = Cursors.WaitCursor
             Log("Installation Parameter")
             Log("Kontor.Net Installationspfad:" & vbTab & m_progpath)
@@ -248,15 +246,15 @@ Public Class wizpage_database
             ' die Standardfirma wird erzeugt wenn noch nicht vorhanden
             ' sonst wird sie nicht neu erzeugt
             ShowBar("Standardfirma wird erstellt", 2, 15)
-            Dim INTernalBatch As String
+            Dim cmd As String
             ' The Standardfirma folder is copied from the demo folder only when it is missing.
             ' StartInitScript later reads its scripts\DBInit.sql.
             If IO.Directory.Exists(IO.Path.Combine(m_progpath & "\config", stfirma)) = False Then
-                INTernalBatch = "xcopy """ & m_progpath & "\config\Demofirma_R4\*.*"" """ & m_progpath & "\config\Standardfirma_R4\*.*"" /E/V/C/Y"
-                Log("Kopiere Standardfirma:" & vbNewLine & INTernalBatch)
+                cmd = "xcopy """ & m_progpath & "\config\Demofirma_R4\*.*"" """ & m_progpath & "\config\Standardfirma_R4\*.*"" /E/V/C/Y"
+                Log("Kopiere Standardfirma:" & vbNewLine & cmd)
                 ' True waits for xcopy to finish, so the folder exists before the steps that
                 ' follow.
-                Shell(INTernalBatch, AppWinStyle.Hide, True)
+                Shell(cmd, AppWinStyle.Hide, True)
                 Log("OK")
                 Debug.Print("Copy Demofirma_R4 -> Standardfirma_R4")
             Else
@@ -327,13 +325,11 @@ Public Class wizpage_database
         ' Liefert einen Knoten für die angegebene Firmen_ID zurück.
         '*************************************************
         Dim mDoc As XmlDocument = New XmlDocument()
-        Dim nd As XmlNode
         Try
             mDoc.Load(ProgPath & "\config\config.xml")
             ' The id is placed inside double quotes in the XPath, so an id that contains " breaks
             ' the expression.
-            nd = mDoc.SelectSingleNode("/config/firma[@id=" & Chr(34) & FirmenID & Chr(34) & "]")
-            Return nd
+            Return mDoc.SelectSingleNode("/config/firma[@id=" & Chr(34) & FirmenID & Chr(34) & "]")
         Catch ex As Exception
             MsgBox(ex.ToString)
             Return Nothing
@@ -389,7 +385,6 @@ Public Class wizpage_database
 
             Dim ds As DataSet = Nothing
             Dim dbpath As String = ""
-            Dim DataBaseName As String = "NewDataBase"
             Dim bakpath As String
             Dim sql As String = ""
             Dim stexist As Boolean = False
@@ -411,7 +406,7 @@ Public Class wizpage_database
             da.Fill(ds)
             Dim dbpath_ar() As String
             ' name -> Tabelle 1.Zeile .. feld 2 (Dbpath)
-            dbpath_ar = CType(ds.Tables(1).Rows.Item(0).Item(2), String).ToString().Split("\")
+            dbpath_ar = CType(ds.Tables(1).Rows.Item(0).Item(2), String).Split("\")
 
             da.Dispose()
             ds.Dispose()
@@ -498,7 +493,7 @@ Public Class wizpage_database
                     Application.DoEvents()
                     ' Only a freshly restored Standardfirma is emptied. An existing one keeps its
                     ' data.
-                    InitTabel(DBConnection, stfirma)
+                    InitTable(DBConnection, stfirma)
                     Console.WriteLine(" ")
 
                 End If
@@ -529,7 +524,7 @@ Public Class wizpage_database
     ''' <summary>
     ''' Empties every table listed in _KONTOR_TABELLEN whose Init flag is true.
     ''' </summary>
-    Public Function InitTabel(ByVal conns As String, ByVal DBName As String) As Boolean
+    Public Function InitTable(ByVal conns As String, ByVal DBName As String) As Boolean
         Dim dbConnection As New SqlConnection(conns)
         Dim dbcommand As New SqlCommand
         Dim ds As New DataSet
@@ -600,7 +595,7 @@ Public Class wizpage_database
         Try
             Log("Führe DBinit Script aus:" & vbTab & DBName & vbTab & Firma)
             Try
-                ' The script is read from the company folder, not from the SciptName constant. A
+                ' The script is read from the company folder, not from the ScriptName constant. A
                 ' missing file returns False.
                 sql = System.IO.File.ReadAllText(m_progpath & "\config\" + Firma + "\scripts\DBInit.sql")
             Catch
@@ -654,7 +649,7 @@ Public Class wizpage_database
         Try
             dbcommand1.CommandTimeout = 600
             Log("Führe Datenbankbefehl aus: " & vbNewLine & Sql)
-            ret = CInt(dbcommand1.ExecuteNonQuery())
+            ret = dbcommand1.ExecuteNonQuery()
             Log("OK")
             Return ret
         Catch ex As Exception
