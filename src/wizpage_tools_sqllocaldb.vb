@@ -26,8 +26,8 @@ Public Class wizpage_tools_sqllocaldb
             download_url = downloadpath_32
         End If
 
-        Dim WindowsUserPath = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "Downloads")
-        download_dst = WindowsUserPath & "\" & IO.Path.GetFileName(download_url.Replace("/", "\"))
+        Dim downloadsfolder = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "Downloads")
+        download_dst = downloadsfolder & "\" & IO.Path.GetFileName(download_url.Replace("/", "\"))
 
         Download(download_url, download_dst)
 
@@ -44,8 +44,8 @@ Public Class wizpage_tools_sqllocaldb
     Sub Download(url As String, dstfile As String)
         Try
             client = New Net.WebClient
-            Dim urlImage As New Uri(url)
-            client.DownloadFileAsync(urlImage, download_dst)
+            Dim uri As New Uri(url)
+            client.DownloadFileAsync(uri, download_dst)
             Timer1.Start()
 
         Catch ex As Exception
